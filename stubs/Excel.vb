@@ -17,19 +17,15 @@ Namespace Microsoft.Office.Interop.Excel
     End Enum
 
     Public Enum XlYesNoGuess
-        xlGuess = 0
-        xlYes = 1
         xlNo = 2
     End Enum
 
     Public Enum XlSortOrientation
         xlSortColumns = 1
-        xlSortRows = 2
     End Enum
 
     Public Enum XlSortMethod
         xlPinYin = 1
-        xlStroke = 2
     End Enum
 
     Public Enum XlHAlign
@@ -247,20 +243,14 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
 
         ' What is typed as in the user's language: numbers are read in the current culture.
-        Public Property FormulaLocal As Object
-            Get
-                Return Text
-            End Get
+        Public WriteOnly Property FormulaLocal As Object
             Set(ByVal typed As Object)
                 Enter(typed, System.Globalization.CultureInfo.CurrentCulture)
             End Set
         End Property
 
         ' What is typed as in Excel's English: numbers are read in the invariant culture.
-        Public Property Formula As Object
-            Get
-                Return Convert.ToString(Value, System.Globalization.CultureInfo.InvariantCulture)
-            End Get
+        Public WriteOnly Property Formula As Object
             Set(ByVal typed As Object)
                 Enter(typed, System.Globalization.CultureInfo.InvariantCulture)
             End Set

@@ -5,7 +5,6 @@
 
 Namespace Microsoft.Office.Core
     Public Enum RibbonControlSize
-        RibbonControlSizeRegular = 0
         RibbonControlSizeLarge = 1
     End Enum
 End Namespace
