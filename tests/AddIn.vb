@@ -35,16 +35,20 @@ Public Class AddIn
         Assert.Empty(pending)
     End Sub
 
+    ' A dialog with no answer left is closed, so that the test fails rather than waits.
     Private Sub Answer(ByVal pending As Queue(Of String))
         Dim dialog As Form = System.Windows.Forms.Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(shown) shown.Modal)
-        If dialog Is Nothing OrElse pending.Count = 0 Then Return
+        If dialog Is Nothing Then Return
         Dim isMessage As Boolean = dialog.GetType().Name = "MessageBoxForm"
         ' A file dialog is answered once it lists the folder, when its reading thread has done.
         If Not isMessage AndAlso Not dialog.Controls.OfType(Of ListView)().Any(Function(files) files.Items.Count > 0) Then Return
+        If isMessage Then Messages.Add(dialog.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dialog))
+        If pending.Count = 0 Then
+            dialog.Close()
+            Return
+        End If
         Dim answer As String = pending.Dequeue()
-        If isMessage Then
-            Messages.Add(dialog.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dialog))
-        ElseIf answer <> "Cancel" Then
+        If Not isMessage AndAlso answer <> "Cancel" Then
             dialog.Controls.OfType(Of ComboBox)().First(Function(box) box.GetType() Is GetType(ComboBox) AndAlso box.Text = "").Text = answer
             answer = "Open"
         End If
