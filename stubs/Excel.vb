@@ -93,7 +93,8 @@ Namespace Microsoft.Office.Interop.Excel
         Friend Active As Worksheet
         Private added As Integer
 
-        ' A new sheet, named as Excel names it, after the sheet given, else before the sheet given or the active one; it becomes active.
+        ' A new sheet, named as Excel names it, after the sheet given, else before the sheet given or the active
+        ' one; it becomes active.
         Public Function Add(Optional ByVal Before As Object = Nothing, Optional ByVal After As Object = Nothing) As Worksheet
             added += 1
             Dim sheet As New Worksheet(Me) With {.Name = "Лист" & added}
