@@ -90,12 +90,14 @@ Public Class ExcelWindow
         Dim last As Excel.Range = sheet.Cells.SpecialCells(Excel.XlCellType.xlCellTypeLastCell)
         grid.ColumnCount = Math.Max(last.Column, active.Column) + 5
         grid.RowCount = Math.Max(last.Row, active.Row) + 20
+        For row As Integer = 1 To grid.RowCount
+            grid.Rows(row - 1).HeaderCell.Value = row.ToString()
+        Next
         For column As Integer = 1 To grid.ColumnCount
             grid.Columns(column - 1).HeaderText = ColumnName(column)
             grid.Columns(column - 1).SortMode = DataGridViewColumnSortMode.NotSortable
             For row As Integer = 1 To grid.RowCount
                 grid(column - 1, row - 1).Value = sheet.Cells(row, column).Text
-                grid.Rows(row - 1).HeaderCell.Value = row.ToString()
             Next
         Next
         grid.CurrentCell = grid(active.Column - 1, active.Row - 1)

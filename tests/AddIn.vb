@@ -59,7 +59,7 @@ Public Class AddIn
     Public Function Open(ParamArray ByVal rows() As String) As Worksheet
         IO.File.WriteAllLines("list.txt", rows.Select(Function(row) row.Replace("|", vbTab)))
         Excel.Workbooks.Open(IO.Path.GetFullPath("list.txt"), , , 1)
-        Return Excel.ActiveSheet
+        Return Sheet
     End Function
 
     ' The data file as the windows write it: a DataSet with the tables PriceList and Match.
