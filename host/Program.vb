@@ -1,6 +1,7 @@
 ' The one short example that does Excel's part: it creates the Excel stand-in with an empty workbook, starts the
 ' add-in as Excel's loader does, and shows the add-in's ribbon above a read-only grid of the active sheet, whose
 ' current cell is Excel's active cell. The grid is shown again after each click and whenever the window is activated.
+' As Excel does, it goes on when a button's code fails, and shows the error in a message box.
 Module Program
     <STAThread()>
     Sub Main()
@@ -54,7 +55,11 @@ Public Class ExcelWindow
             Dim button As RibbonButton = item
             Dim shown As New Button With {.Text = button.Label, .Image = button.Image, .TextImageRelation = TextImageRelation.ImageAboveText, .AutoSize = True}
             AddHandler shown.Click, Sub()
-                                        button.PerformClick()
+                                        Try
+                                            button.PerformClick()
+                                        Catch failure As Exception
+                                            MessageBox.Show(failure.Message, button.Label)
+                                        End Try
                                         ShowSheet()
                                     End Sub
             Return {shown}
