@@ -37,6 +37,7 @@ Public Class FormMatch
                 End If
 
             Catch
+                DS.Reset()
 
                 DT_Price.Columns.Add("Mat")                   'Формируем структуру таблицы 'PriceList'
                 DT_Price.Columns.Add("Unit")
@@ -87,19 +88,24 @@ Public Class FormMatch
     Private Sub FormMatch_Deactivate(sender As Object, e As EventArgs) Handles Me.Deactivate 'Сохраняем данные при потере фокуса
 
         Try
-            ' A failed write is ignored, and the form still closes.
-            DS.WriteXml(fName)        'Запись в XML-файл
-        Catch
-
+            ' The cell and row being typed are saved too. A failed write is shown, and the form
+            ' stays open with its data.
+            dgvMatch.EndEdit()
+            Me.BindingContext(DS, "Match").EndCurrentEdit()
+            DS.WriteXml(fName, XmlWriteMode.WriteSchema)        'Запись в XML-файл
+        Catch ex As Exception
+            MsgBox(ex.Message, vbCritical)
+            Exit Sub
         End Try
 
-        ' Any loss of focus saves the data and closes the form.
+        ' Once the data is saved, any loss of focus closes the form.
         Me.Close()                   'Закрываем форму
     End Sub
 
     Private Sub dgvMatchit_EditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs) Handles dgvMatch.EditingControlShowing
         'Событие возникает при начале редактирования ячейки
         Dim tb As DataGridViewTextBoxEditingControl = CType(e.Control, DataGridViewTextBoxEditingControl)
+        RemoveHandler tb.KeyPress, AddressOf TextCell_KeyPress
         AddHandler tb.KeyPress, AddressOf TextCell_KeyPress
     End Sub
 

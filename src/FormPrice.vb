@@ -29,6 +29,7 @@ Public Class FormPrice
 
             Catch
                 'Не читается файл со сбоем. Создаем новые таблицы
+                DS.Reset()
                 DT_Price.Columns.Add("Mat")
                 DT_Price.Columns.Add("Unit")
                 DT_Price.Columns.Add("Price")
@@ -64,13 +65,17 @@ Public Class FormPrice
     End Sub
 
     ''' <summary>
-    ''' Losing activation always saves and closes the window. Write errors are ignored.
+    ''' Losing activation saves, with the cell and row being typed, and closes the window. A failed
+    ''' write is shown, and the window stays open with its data.
     ''' </summary>
     Private Sub FormPrice_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
         Try 'пробую записать
-            DS.WriteXml(fName)
-        Catch
-
+            dgvPrice.EndEdit()
+            Me.BindingContext(DS, "PriceList").EndCurrentEdit()
+            DS.WriteXml(fName, XmlWriteMode.WriteSchema)
+        Catch ex As Exception
+            MsgBox(ex.Message, vbCritical)
+            Exit Sub
         End Try
         Me.Close()
 
@@ -79,6 +84,7 @@ Public Class FormPrice
 
         ' это событие полезно при проверке вводимых данных
         Dim tb As DataGridViewTextBoxEditingControl = CType(e.Control, DataGridViewTextBoxEditingControl)
+        RemoveHandler tb.KeyPress, AddressOf TextCell_KeyPress
         AddHandler tb.KeyPress, AddressOf TextCell_KeyPress
     End Sub
     Private Sub TextCell_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)

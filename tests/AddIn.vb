@@ -62,7 +62,7 @@ Public Class AddIn
         Return Sheet
     End Function
 
-    ' The data file as the windows write it: a DataSet with the tables PriceList and Match.
+    ' The data file as the windows write it: a DataSet with its schema and the tables PriceList and Match.
     Public Shared Sub WriteData(ByVal prices()() As String, ByVal links()() As String)
         Dim data As New System.Data.DataSet
         Dim tables = {data.Tables.Add("PriceList"), data.Tables.Add("Match")}
@@ -78,7 +78,7 @@ Public Class AddIn
         For Each row In links
             tables(1).Rows.Add(row)
         Next
-        data.WriteXml(DataFile)
+        data.WriteXml(DataFile, System.Data.XmlWriteMode.WriteSchema)
     End Sub
 
     Public ReadOnly Property Sheet As Worksheet

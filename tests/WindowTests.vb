@@ -15,13 +15,12 @@ Public Class WindowTests
         Raise(grid, "OnRowHeaderMouseDoubleClick", New DataGridViewCellMouseEventArgs(-1, row.Index, 0, 0, New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)))
     End Sub
 
-    ' Types into the cell of the current row, as the grid's editor takes it. Entering the new row, Mono's grid adds an
-    ' empty row and moves the cursor below it; a typed row is ended by moving to another row, here the first.
+    ' Types into the cell of the current row, as the grid's editor takes it, and leaves the editor open: the user may
+    ' leave the window while typing. Entering the new row, Mono's grid adds an empty row and moves the cursor below it.
     Private Shared Sub Type(ByVal grid As DataGridView, ByVal column As Integer, ByVal text As String)
         grid.CurrentCell = grid(column, grid.CurrentCell.RowIndex)
         grid.BeginEdit(True)
         grid.EditingControl.Text = text
-        grid.EndEdit()
     End Sub
 
     ' The keys the cell's editor lets through, each typed after the text given.
@@ -55,7 +54,6 @@ Public Class WindowTests
         grid.CurrentCell = grid(1, grid.CurrentCell.RowIndex)
         price.Controls.OfType(Of ComboBox)().Single().SelectedItem = "куб.м"
         Type(grid, 2, "20000,5")
-        grid.CurrentCell = grid(0, 0)
         Raise(price, "OnDeactivate", EventArgs.Empty)
         Assert.True(price.IsDisposed)
 
@@ -88,7 +86,6 @@ Public Class WindowTests
         grid.CurrentCell = grid(2, grid.CurrentCell.RowIndex)
         links.Controls.OfType(Of ComboBox)().Single(Function(box) box.Name = "cbUnit").SelectedItem = "шт."
         Type(grid, 3, "2")
-        grid.CurrentCell = grid(0, 0)
         Raise(links, "OnDeactivate", EventArgs.Empty)
         Assert.True(links.IsDisposed)
 
@@ -122,6 +119,36 @@ Public Class WindowTests
         Assert.Equal({"Деталь", "Материал", "Ед.изм.", "Кол-во"}, grid.Columns.Cast(Of DataGridViewColumn)().Select(Function(column) column.HeaderText))
         Assert.Equal(1, grid.Rows.Count)
         Raise(links, "OnDeactivate", EventArgs.Empty)
+        ' A file that breaks off after its schema: the tables read so far are dropped, not added twice.
+        AddIn.WriteData({({"ЛДСП", "кв.м", "500"})}, {})
+        Dim whole As String = IO.File.ReadAllText(AddIn.DataFile)
+        For Each button In {"btnPrice", "btnMatch"}
+            IO.File.WriteAllText(AddIn.DataFile, whole.Remove(whole.IndexOf("</PriceList>")))
+            addIn.Click(button)
+            Dim shown As Form = System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Last()
+            Assert.Equal(1, shown.Controls.OfType(Of DataGridView)().Single().Rows.Count)
+            Raise(shown, "OnDeactivate", EventArgs.Empty)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub CellsLeftEmptyComeBackInTheirColumns()
+        Dim addIn As New AddIn
+        For Each opened In {("btnPrice", 2, {"Ручка", "", "150"}), ("btnMatch", 3, {"Фасад", "", "", "2"})}
+            addIn.Click(opened.Item1)
+            Dim shown As Form = System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Last()
+            Dim grid = shown.Controls.OfType(Of DataGridView)().Single()
+            grid.Focus()
+            grid.CurrentCell = grid(0, grid.NewRowIndex)
+            Type(grid, 0, opened.Item3(0))
+            Type(grid, opened.Item2, opened.Item3(opened.Item2))
+            Raise(shown, "OnDeactivate", EventArgs.Empty)
+            addIn.Click(opened.Item1)
+            shown = System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Last()
+            grid = shown.Controls.OfType(Of DataGridView)().Single()
+            Assert.Equal(opened.Item3, Values(grid.Rows.Cast(Of DataGridViewRow)().Single(Function(row) opened.Item3(0).Equals(row.Cells(0).Value))))
+            Raise(shown, "OnDeactivate", EventArgs.Empty)
+        Next
     End Sub
 
     <Fact>
