@@ -103,9 +103,9 @@ Partial Public Class RibbonPRO100
                 If Not IsNothing(dsMaterials.Tables("PriceList")) Then
                     ' The unit comes from the first PriceList row whose Mat equals the material; a
                     ' material with no row, or no PriceList at all, defaults to "кв.м".
-                    For index As UShort = 0 To dsMaterials.Tables("PriceList").Rows.Count - 1
-                        If dsMaterials.Tables("PriceList").Rows(index).Item("Mat") = MatInDict Then
-                            dictMaterials.Add(MatInDict, dsMaterials.Tables("PriceList").Rows(index).Item("Unit"))
+                    For index As Integer = 0 To dsMaterials.Tables("PriceList").Rows.Count - 1
+                        If dsMaterials.Tables("PriceList").Rows(index).Item("Mat").ToString = MatInDict Then
+                            dictMaterials.Add(MatInDict, dsMaterials.Tables("PriceList").Rows(index).Item("Unit").ToString)
                             CheckUnit = False
                             Exit For
                         End If
@@ -519,11 +519,11 @@ Partial Public Class RibbonPRO100
             If IsNothing(dsMaterials.Tables("PriceList")) = False Then
                 If dsMaterials.Tables("PriceList").Rows.Count > 0 Then
                     For index As UShort = 0 To dsMaterials.Tables("PriceList").Rows.Count - 1
-                        If dsMaterials.Tables("PriceList").Rows(index).Item("Mat") = MatInDict Then
+                        If dsMaterials.Tables("PriceList").Rows(index).Item("Mat").ToString = MatInDict Then
                             ' Only the unit "куб.м" switches the row to volume; any other unit
                             ' keeps the area. This loop does not stop at the first match, so the
                             ' last matching price row wins.
-                            If dsMaterials.Tables("PriceList").Rows(index).Item("Unit") = "куб.м" Then
+                            If dsMaterials.Tables("PriceList").Rows(index).Item("Unit").ToString = "куб.м" Then
                                 wSheet.Cells(IndexRowOut, 3).FormulaLocal = "куб.м"
                                 wSheet.Cells(IndexRowOut, 4).FormulaLocal = ExcelSheet.Cells(IndexMat, 2).Value * ExcelSheet.Cells(IndexMat, 4).Value * ExcelSheet.Cells(IndexMat, 6).Value * ExcelSheet.Cells(IndexMat, 7).Value / 1000000000 'Объем итого
                             End If
@@ -583,18 +583,20 @@ Partial Public Class RibbonPRO100
                         ' Part text, ignoring case; one part can pull in several fittings, each on
                         ' its own row. An empty part name is found in every Part text, so it links
                         ' every fitting.
-                        If InStr(LCase(dsMaterials.Tables("Match").Rows(index).Item("Part")), LCase(PartInDict), CompareMethod.Text) <> 0 Then
+                        If InStr(LCase(dsMaterials.Tables("Match").Rows(index).Item("Part").ToString), LCase(PartInDict), CompareMethod.Text) <> 0 Then
                             wSheet.Cells(IndexRowOut, 2).FormulaLocal = dsMaterials.Tables("Match").Rows(index).Item("Mat")
                             wSheet.Cells(IndexRowOut, 3).FormulaLocal = dsMaterials.Tables("Match").Rows(index).Item("Unit")
                             wSheet.Cells(IndexRowOut, 4).FormulaLocal = dsMaterials.Tables("Match").Rows(index).Item("Qnt")
                             ' The price of a linked fitting is the last PriceList row with the
                             ' same Mat; if none matches, the price cell stays empty and no cost is
                             ' computed.
-                            For index2 As UShort = 0 To dsMaterials.Tables("PriceList").Rows.Count - 1
-                                If dsMaterials.Tables("PriceList").Rows(index2).Item("Mat") = dsMaterials.Tables("Match").Rows(index).Item("Mat") Then
-                                    wSheet.Cells(IndexRowOut, 5).FormulaLocal = dsMaterials.Tables("PriceList").Rows(index2).Item("Price") 'Цена
-                                End If
-                            Next
+                            If IsNothing(dsMaterials.Tables("PriceList")) = False Then
+                                For index2 As Integer = 0 To dsMaterials.Tables("PriceList").Rows.Count - 1
+                                    If dsMaterials.Tables("PriceList").Rows(index2).Item("Mat").ToString = dsMaterials.Tables("Match").Rows(index).Item("Mat").ToString Then
+                                        wSheet.Cells(IndexRowOut, 5).FormulaLocal = dsMaterials.Tables("PriceList").Rows(index2).Item("Price") 'Цена
+                                    End If
+                                Next
+                            End If
                             IndexRowOut = IndexRowOut + 1
                         End If
                     Next

@@ -93,6 +93,26 @@ Public Class SheetJobTests
     End Sub
 
     <Fact>
+    Public Sub MaterialsAndCalculationTakeADataFileWithoutPricesOrWithEmptyCells()
+        Dim addIn As New AddIn
+        Dim list As Worksheet = addIn.Open(Parts)
+        AddIn.WriteData({}, {({"Полка", "Полкодержатель", "шт.", "4"})})
+        addIn.Click("btnCalcMat")
+        Assert.Equal("ЛДСП|кв.м|1,12296", addIn.Rows(1, 3).Single())
+        list.Activate()
+        addIn.Click("btnCalc")
+        Assert.Equal("6|Полкодержатель|шт.|4||", addIn.Rows(7, 6).Last())
+        ' Rows as a window saves them where a name, a unit or a part was not filled in.
+        AddIn.WriteData({(New String() {Nothing, Nothing, Nothing}), ({"МДФ", Nothing, "20000"})}, {({Nothing, "Ручка", "шт.", "1"}), ({"Полка", "Полкодержатель", "шт.", "4"})})
+        list.Activate()
+        addIn.Click("btnCalcMat")
+        Assert.Equal("МДФ|куб.м|0,008496576", addIn.Rows(3, 3).Last())
+        list.Activate()
+        addIn.Click("btnCalc")
+        Assert.Equal({"5|МДФ|кв.м|0,472032|20000|9440,64", "6|Полкодержатель|шт.|4||", "|||||"}, addIn.Rows(8, 6).Skip(5))
+    End Sub
+
+    <Fact>
     Public Sub EveryListJobRefusesARowWithoutMaterialOrWithASizeThatIsNoNumber()
         Dim addIn As New AddIn
         addIn.Type("tbMat", "ЛДСП")
