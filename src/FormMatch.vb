@@ -102,7 +102,7 @@ Public Class FormMatch
         Me.Close()                   'Закрываем форму
     End Sub
 
-    Private Sub dgvMatchit_EditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs) Handles dgvMatch.EditingControlShowing
+    Private Sub dgvMatch_EditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs) Handles dgvMatch.EditingControlShowing
         'Событие возникает при начале редактирования ячейки
         Dim tb As DataGridViewTextBoxEditingControl = CType(e.Control, DataGridViewTextBoxEditingControl)
         RemoveHandler tb.KeyPress, AddressOf TextCell_KeyPress
@@ -130,12 +130,12 @@ Public Class FormMatch
 
     End Sub
 
-    Private Sub dgvMatchit_KeyDown(sender As Object, e As KeyEventArgs) Handles dgvMatch.KeyDown
+    Private Sub dgvMatch_KeyDown(sender As Object, e As KeyEventArgs) Handles dgvMatch.KeyDown
         ' Enter is swallowed so the current cell does not move to the next row.
         If e.KeyCode = Keys.Enter Then e.Handled = True
     End Sub
 
-    Private Sub dgvMatchit_CellEnter(sender As Object, e As DataGridViewCellEventArgs) Handles dgvMatch.CellEnter
+    Private Sub dgvMatch_CellEnter(sender As Object, e As DataGridViewCellEventArgs) Handles dgvMatch.CellEnter
         Dim cellX, cellY As UInteger
 
         ' The old value is stored before the focus checks, so it is kept even when no combo is

@@ -80,7 +80,7 @@ Public Class FormPrice
         Me.Close()
 
     End Sub
-    Private Sub dgvPriceit_EditingControlShowing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles dgvPrice.EditingControlShowing
+    Private Sub dgvPrice_EditingControlShowing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles dgvPrice.EditingControlShowing
 
         ' это событие полезно при проверке вводимых данных
         Dim tb As DataGridViewTextBoxEditingControl = CType(e.Control, DataGridViewTextBoxEditingControl)
@@ -113,7 +113,7 @@ Public Class FormPrice
         End If
 
     End Sub
-    Private Sub dgvPriceit_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles dgvPrice.KeyDown
+    Private Sub dgvPrice_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles dgvPrice.KeyDown
         ' Swallowing Enter keeps the current cell from moving to the next row.
         If e.KeyCode = Keys.Enter Then
             e.Handled = True
@@ -121,7 +121,7 @@ Public Class FormPrice
 
     End Sub
 
-    Private Sub dgvPriceit_CellEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvPrice.CellEnter
+    Private Sub dgvPrice_CellEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvPrice.CellEnter
         ' This runs before the focus checks, so oldVar follows every cell change. DBNull becomes
         ' an empty string.
         If IsDBNull(sender.CurrentCell.Value) = False Then oldVar = sender.CurrentCell.Value Else oldVar = ""
